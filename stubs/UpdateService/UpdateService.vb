@@ -1,6 +1,7 @@
-' Stand-in for the game's update web service, the server that src/VELMENO's proxy calls. It is not
-' that server: a small HttpListener program that answers the proxy's SOAP 1.1 calls from the data
-' files beside it, and serves the files that its item list names.
+' Stand-in for the game's update and sign-in web service, the server that src/VELMENO's proxy calls.
+' It is not that server: a small HttpListener program that answers the proxy's eleven SOAP 1.1
+' operations from the data files beside it and the request, and serves the files that its item list
+' names.
 ' Run: mono UpdateService.exe [port] [data folder]   (port 80 and the data folder beside it by default)
 Imports System.Collections.Specialized
 Imports System.IO
@@ -9,6 +10,7 @@ Imports System.Runtime.Serialization.Formatters.Binary
 Imports System.Security.Cryptography
 Imports System.Text
 Imports System.Threading
+Imports System.Linq
 Imports System.Xml
 
 Public Class UpdateService
@@ -18,6 +20,9 @@ Public Class UpdateService
 
     Private ReadOnly Listener As New HttpListener
     Private ReadOnly DataFolder As String
+    ' Live tickets and their callsigns; votes by poll and option. Both last as long as the service.
+    Private ReadOnly Tickets As New Dictionary(Of String, String)
+    Private ReadOnly Votes As New Dictionary(Of String, Integer)
 
     Public Shared Sub Main(ByVal Args As String())
         Dim Port As Integer = If(Args.Length > 0, CInt(Args(0)), 80)
@@ -114,7 +119,22 @@ Public Class UpdateService
 
 #End Region
 
-#Region " Item list "
+#Region " Data "
+
+    ' A data file beside the service: one record a line, its fields tab-separated; blank lines and
+    ' lines starting with # are left out.
+    Private Function ReadData(ByVal Name As String) As List(Of String())
+        Dim Records As New List(Of String())
+        For Each Line As String In File.ReadAllLines(Path.Combine(DataFolder, Name))
+            If Line.Trim() <> "" AndAlso Not Line.StartsWith("#") Then Records.Add(Line.Split(ControlChars.Tab))
+        Next
+        Return Records
+    End Function
+
+    ' accounts.txt: callsign, password. The callsign is found in any case.
+    Private Function FindAccount(ByVal Callsign As String) As String()
+        Return ReadData("accounts.txt").Find(Function(Account) String.Equals(Account(0), Callsign, StringComparison.OrdinalIgnoreCase))
+    End Function
 
     ' items.txt: one item a line, tab-separated: file name, path, required (Y/N), beta flag (Y, N
     ' or - for none). An item whose file lies in files/ gets its hash and a URL on this service;
@@ -125,9 +145,7 @@ Public Class UpdateService
         For Each Column As String In New String() {"SecureItemFileName", "SecureItemPath", "SecureItemHash", "SecureItemRequired", "SecureItemURL", "SecureItemBetaFlag"}
             Table.Columns.Add(Column)
         Next
-        For Each Line As String In File.ReadAllLines(Path.Combine(DataFolder, "items.txt"))
-            If Line.Trim() = "" OrElse Line.StartsWith("#") Then Continue For
-            Dim Fields As String() = Line.Split(ControlChars.Tab)
+        For Each Fields As String() In ReadData("items.txt")
             Dim Served As String = Path.Combine(FilesFolder(), Fields(0))
             Dim Row As DataRow = Table.NewRow()
             Row("SecureItemFileName") = Fields(0)
@@ -165,24 +183,13 @@ Public Class UpdateService
         Dim Names As New XmlNamespaceManager(Message.NameTable)
         Names.AddNamespace("soap", SoapNamespace)
         Dim Operation As XmlElement = CType(Message.SelectSingleNode("/soap:Envelope/soap:Body/*", Names), XmlElement)
-        Dim Host As String = Context.Request.Headers("Host")
-        Dim Outputs As New NameValueCollection
-
-        Select Case Operation.LocalName
-            Case "SecureList"
-                Try
-                    Dim Items As String = Encode(ReadItems(Host))
-                    Outputs.Add("SecureListResult", "0")
-                    Outputs.Add("SecureItems", Items)
-                Catch ex As IOException
-                    Console.WriteLine("SecureList: " & ex.Message)
-                    Outputs.Add("SecureListResult", "1")
-                    Outputs.Add("SecureItems", "")
-                End Try
-            Case Else
-                SendFault(Context.Response, "Unknown operation " & Operation.LocalName)
-                Return
-        End Select
+        Dim Outputs As NameValueCollection
+        Try
+            Outputs = Perform(Operation, Context.Request.Headers("Host"))
+        Catch ex As Exception
+            SendFault(Context.Response, Operation.LocalName & ": " & ex.Message)
+            Return
+        End Try
 
         Send(Context.Response, 200, "text/xml; charset=utf-8", Envelope(Sub(Writer)
                                                                            Writer.WriteStartElement(Operation.LocalName & "Response", ServiceNamespace)
@@ -193,12 +200,131 @@ Public Class UpdateService
                                                                        End Sub))
     End Sub
 
+    ' Carries out one operation: its parameters are the children of its element, by name. Gives its
+    ' outputs by name, the result first (status 0 is success, 1 a refusal); a call that the service
+    ' rejects throws, and is answered with a fault.
+    Private Function Perform(ByVal Operation As XmlElement, ByVal Host As String) As NameValueCollection
+        Dim Name As String = Operation.LocalName
+        Dim Param As Func(Of String, String) = Function(Parameter) If(Operation(Parameter, ServiceNamespace) Is Nothing, "", Operation(Parameter, ServiceNamespace).InnerText)
+        Dim Owner As String = Nothing
+        SyncLock Tickets
+            Tickets.TryGetValue(Param("Ticket"), Owner)
+        End SyncLock
+        Dim Outputs As New NameValueCollection
+
+        Select Case Name
+            Case "SecureList"
+                Try
+                    Dim Items As String = Encode(ReadItems(Host))
+                    Outputs.Add("SecureListResult", "0")
+                    Outputs.Add("SecureItems", Items)
+                Catch ex As IOException
+                    Console.WriteLine("SecureList: " & ex.Message)
+                    Outputs.Add("SecureListResult", "1")
+                    Outputs.Add("SecureItems", "")
+                End Try
+
+            Case "Authenticate"
+                Dim Account As String() = FindAccount(Param("Callsign"))
+                If Account IsNot Nothing AndAlso Account(1) = Param("Password") Then
+                    Dim Ticket As String = Guid.NewGuid().ToString("N")
+                    SyncLock Tickets
+                        Tickets(Ticket) = Account(0)
+                    End SyncLock
+                    Outputs.Add("AuthenticateResult", "0")
+                    Outputs.Add("ActualCallsign", Account(0))
+                    Outputs.Add("GeneratedPassword", Guid.NewGuid().ToString("N").Substring(0, 12))
+                    Outputs.Add("Ticket", Ticket)
+                Else
+                    Outputs.Add("AuthenticateResult", "1")
+                    Outputs.Add("ActualCallsign", "")
+                    Outputs.Add("GeneratedPassword", "")
+                    Outputs.Add("Ticket", "")
+                End If
+
+            Case "IsAuthenticated"
+                Outputs.Add("IsAuthenticatedResult", If(Owner Is Nothing, "1", "0"))
+
+            Case "Logout"
+                SyncLock Tickets
+                    Outputs.Add("LogoutResult", If(Owner IsNot Nothing AndAlso Tickets.Remove(Param("Ticket")), "0", "1"))
+                End SyncLock
+
+            Case "GetClientVersion"
+                Outputs.Add("GetClientVersionResult", CInt(File.ReadAllText(Path.Combine(DataFolder, "version.txt")).Trim()).ToString())
+
+            Case "GetClientUpdates"
+                Outputs.Add("GetClientUpdatesResult", Encode(ReadItems(Host)))
+
+            Case "GetMessages"
+                ' messages.txt: callsign, message. The ticket's owner gets theirs, one a line.
+                Dim Messages As New List(Of String)
+                If Owner IsNot Nothing Then
+                    For Each Record As String() In ReadData("messages.txt")
+                        If String.Equals(Record(0), Owner, StringComparison.OrdinalIgnoreCase) Then Messages.Add(Record(1))
+                    Next
+                End If
+                Outputs.Add("GetMessagesResult", If(Owner Is Nothing, "1", "0"))
+                Outputs.Add("Messages", String.Join(vbLf, Messages))
+
+            Case "GetFeedbackPlayersList"
+                Outputs.Add("GetFeedbackPlayersListResult", String.Join(vbLf, ReadData("accounts.txt").ConvertAll(Function(Account) Account(0))))
+
+            Case "ProvidePlayerFeedback"
+                Dim Player As String() = FindAccount(Param("Callsign"))
+                If Owner Is Nothing Then Throw New Exception("the ticket is not signed in")
+                If Player Is Nothing Then Throw New Exception("no player " & Param("Callsign"))
+                Dim Feedback As String = Owner & " on " & Player(0) & ": " & Param("Feedback")
+                File.AppendAllText(Path.Combine(DataFolder, "feedback.txt"), Feedback & vbLf)
+                Console.WriteLine("Feedback from " & Feedback)
+
+            Case "GetPolls"
+                ' polls.txt: poll ID, question, then its options. Answered one poll a line: ID,
+                ' question, then each option=votes, tab-separated.
+                Dim Polls As New List(Of String)
+                If Owner IsNot Nothing Then
+                    For Each Poll As String() In ReadData("polls.txt")
+                        Dim Line As New StringBuilder(Poll(0) & vbTab & Poll(1))
+                        For Each PollOption As String In Poll.Skip(2)
+                            Line.Append(vbTab & PollOption & "=" & VoteCount(Poll(0), PollOption))
+                        Next
+                        Polls.Add(Line.ToString())
+                    Next
+                End If
+                Outputs.Add("GetPollsResult", If(Owner Is Nothing, "1", "0"))
+                Outputs.Add("Polls", String.Join(vbLf, Polls))
+
+            Case "SavePollVote"
+                Dim Poll As String() = ReadData("polls.txt").Find(Function(Record) Record(0) = Param("PollID"))
+                If Owner Is Nothing Then Throw New Exception("the ticket is not signed in")
+                If Poll Is Nothing Then Throw New Exception("no poll " & Param("PollID"))
+                If Array.IndexOf(Poll, Param("PollVote"), 2) < 0 Then Throw New Exception("poll " & Poll(0) & " has no option " & Param("PollVote"))
+                SyncLock Votes
+                    Votes(Poll(0) & vbTab & Param("PollVote")) = VoteCount(Poll(0), Param("PollVote")) + 1
+                End SyncLock
+
+            Case Else
+                Throw New Exception("no such operation")
+        End Select
+        Return Outputs
+    End Function
+
+    Private Function VoteCount(ByVal PollID As String, ByVal PollOption As String) As Integer
+        SyncLock Votes
+            Dim Count As Integer = 0
+            Votes.TryGetValue(PollID & vbTab & PollOption, Count)
+            Return Count
+        End SyncLock
+    End Function
+
     Private Sub SendFault(ByVal Response As HttpListenerResponse, ByVal Reason As String)
         Console.WriteLine("Fault: " & Reason)
         Send(Response, 500, "text/xml; charset=utf-8", Envelope(Sub(Writer)
                                                                     Writer.WriteStartElement("soap", "Fault", SoapNamespace)
                                                                     Writer.WriteElementString("faultcode", "soap:Server")
                                                                     Writer.WriteElementString("faultstring", Reason)
+                                                                    ' A fault with no detail would be read as one about the headers.
+                                                                    Writer.WriteElementString("detail", "")
                                                                     Writer.WriteEndElement()
                                                                 End Sub))
     End Sub
