@@ -7,10 +7,10 @@ Imports System.Collections.Specialized
 Imports System.IO
 Imports System.Net
 Imports System.Runtime.Serialization.Formatters.Binary
+Imports System.Linq
 Imports System.Security.Cryptography
 Imports System.Text
 Imports System.Threading
-Imports System.Linq
 Imports System.Xml
 
 Public Class UpdateService
@@ -86,11 +86,10 @@ Public Class UpdateService
     End Function
 
     Private Sub ServeFile(ByVal Context As HttpListenerContext, ByVal Name As String)
+        Dim Served As String = Path.Combine(FilesFolder(), Name)
         Dim Listed As Boolean = False
         Try
-            For Each Row As DataRow In ReadItems("").Tables(0).Rows
-                If Row("SecureItemFileName") = Name AndAlso Not IsDBNull(Row("SecureItemURL")) Then Listed = True
-            Next
+            Listed = ReadData("items.txt").Exists(Function(Item) Item(0) = Name) AndAlso File.Exists(Served)
         Catch ex As IOException
         End Try
         If Not Listed Then
@@ -98,7 +97,7 @@ Public Class UpdateService
             Return
         End If
         Dim Response As HttpListenerResponse = Context.Response
-        Using Source As FileStream = File.OpenRead(Path.Combine(FilesFolder(), Name))
+        Using Source As FileStream = File.OpenRead(Served)
             Response.ContentType = "application/octet-stream"
             Response.ContentLength64 = Source.Length
             Source.CopyTo(Response.OutputStream)
