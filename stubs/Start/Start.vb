@@ -13,13 +13,14 @@ Public Module Start
             Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(Root, "registry"))
         End If
         Dim DirectPlay As Boolean = Array.IndexOf(Args, "-directplay") > -1
+        Dim Port As Integer = If(DirectPlay, 2369, 80)
         Dim UpdaterArgs As String = String.Join(" ", Array.FindAll(Args, Function(Arg) Arg <> "-directplay"))
 
         GameInstall.Install(Root, DirectPlay)
         GameInstall.PointServiceNameHere()
         Dim Service As New UpdateService(UpdateService.DefaultDataFolder())
-        Service.Start(If(DirectPlay, 2369, 80))
-        Console.WriteLine("Game folder: " & Path.Combine(Root, "game") & "; update service stand-in on port " & If(DirectPlay, 2369, 80))
+        Service.Start(Port)
+        Console.WriteLine("Game folder: " & Path.Combine(Root, "game") & "; update service stand-in on port " & Port)
 
         Dim Updater As Process = GameInstall.StartUpdater(UpdaterArgs)
         Updater.WaitForExit()
