@@ -223,8 +223,8 @@ Public Class Form1
     End Sub
 
     Private Sub UpdateComplete(ByVal Cancel As Boolean) Handles Updater.TransferComplete
-        ' Continue the loop if a file download just completed, not when it was cancelled
-        If Cancel Then Exit Sub
+        ' Continue the loop if a file download just completed or failed (its exception collected), not when it was cancelled
+        If Cancel And Updater.Exceptions.Count = 0 Then Exit Sub
         Updater = New HttpAdapter
         Call ContinueUpdate()
 

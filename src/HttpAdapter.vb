@@ -52,6 +52,7 @@ Public Class HttpAdapter
         Optional ByVal ProgressMaxGUI As Object = Nothing)
         If mTransferInProgress Then
             HandleException(New Exception("There is already a transfer in progress."))
+            Exit Sub
         End If
         mURL = URL
         mFilename = Filename
@@ -63,10 +64,11 @@ Public Class HttpAdapter
 
     Protected Sub ThreadDelegate()
         mTransferInProgress = True
+        Dim Failures As Integer = mExceptions.Count
         TransferFile(mURL, mFilename, mProgressMinGUI, mProgressMaxGUI)
         mTransferInProgress = False
-        RaiseEvent TransferComplete(False)
         T = New System.Threading.Thread(AddressOf ThreadDelegate)
+        RaiseEvent TransferComplete(mExceptions.Count > Failures)
     End Sub
 
     Protected Sub TransferFile(ByVal URL As String, ByVal Filename As String, Optional ByRef ProgressMinGUI As Object = Nothing, Optional ByVal ProgressMaxGUI As Object = Nothing)
@@ -77,11 +79,11 @@ Public Class HttpAdapter
             Dim HttpReq As Net.WebRequest = Net.WebRequest.Create(URL)
             HttpRes = HttpReq.GetResponse()
             If IsNumeric(HttpRes.ContentLength) = True Then ResponseSize = HttpRes.ContentLength
-            If ProgressMaxGUI Is Nothing = False Then ProgressMaxGUI.Text = ResponseSize
+            If ProgressMaxGUI Is Nothing = False Then SetText(ProgressMaxGUI, ResponseSize)
             ResponseStream = HttpRes.GetResponseStream()
             StreamToFile(ResponseStream, Filename, ResponseSize, ProgressMinGUI)
-        Catch EX As Exception
-            Exit Sub
+        Catch EX As Exception When Not TypeOf EX Is Threading.ThreadAbortException
+            mExceptions.Add(EX)
         Finally
             Try
                 ResponseStream.Close()
@@ -95,28 +97,39 @@ Public Class HttpAdapter
     End Sub
 
     Protected Sub StreamToFile(ByVal IncomingStream As Stream, ByVal Filename As String, ByVal ExpectedSize As Long, ByRef ProgressMinGUI As Object)
-        Dim OutputStream As FileStream = File.Open(Filename, FileMode.Create)
-        Dim ReadBuffer(1024) As Byte
-        Dim BinaryReader As New BinaryReader(IncomingStream)
-        Dim BytesRead As Integer = BinaryReader.Read(ReadBuffer, 0, 1024)
-        Dim CurPos As Integer
-        While BytesRead > 0
-            CurPos += BytesRead
-            If ProgressMinGUI Is Nothing = False Then ProgressMinGUI.Text = CurPos
-            OutputStream.Write(ReadBuffer, 0, BytesRead)
-            BytesRead = BinaryReader.Read(ReadBuffer, 0, 1024)
-        End While
-        OutputStream.Close()
+        Using OutputStream As FileStream = File.Open(Filename, FileMode.Create)
+            Dim ReadBuffer(1024) As Byte
+            Dim BinaryReader As New BinaryReader(IncomingStream)
+            Dim BytesRead As Integer = BinaryReader.Read(ReadBuffer, 0, 1024)
+            Dim CurPos As Integer
+            While BytesRead > 0
+                CurPos += BytesRead
+                If ProgressMinGUI Is Nothing = False Then SetText(ProgressMinGUI, CurPos)
+                OutputStream.Write(ReadBuffer, 0, BytesRead)
+                BytesRead = BinaryReader.Read(ReadBuffer, 0, 1024)
+            End While
+        End Using
+    End Sub
+
+    Protected Delegate Sub SetTextCallback(ByVal Target As Object, ByVal Text As String)
+
+    Protected Sub SetText(ByVal Target As Object, ByVal Text As String)
+        If Target.InvokeRequired = True Then
+            Target.Invoke(New SetTextCallback(AddressOf SetText), New Object() {Target, Text})
+        Else
+            Target.Text = Text
+        End If
     End Sub
 
     Public Function GetString(ByVal URL As String) As String
         Dim HttpReq As Net.WebRequest = Net.WebRequest.Create(URL)
-        Dim HttpRes As Net.WebResponse = HttpReq.GetResponse()
-        Dim IncomingStream As Stream = HttpRes.GetResponseStream()
-        Dim ReturnString As String = StreamToString(IncomingStream)
-        IncomingStream.Close()
-        HttpRes.Close()
-        Return ReturnString
+        Using HttpRes As Net.WebResponse = HttpReq.GetResponse()
+            Dim IncomingStream As Stream = HttpRes.GetResponseStream()
+            Dim ReturnString As String = StreamToString(IncomingStream)
+            IncomingStream.Close()
+            HttpRes.Close()
+            Return ReturnString
+        End Using
     End Function
 
     Protected Function StreamToString(ByVal IncomingStream As Stream) As String

@@ -61,27 +61,75 @@ End Class
 
 Public Class HttpAdapterTests
 
+    ' Waits for TransferComplete while this thread pumps its messages, as a form's thread does.
+    Private Shared Function WaitForComplete(ByVal Adapter As HttpAdapter, ByVal Start As Action) As Boolean
+        Dim Aborted As Boolean? = Nothing
+        AddHandler Adapter.TransferComplete, Sub(a As Boolean) Aborted = a
+        Start()
+        Dim Until As DateTime = DateTime.Now.AddSeconds(10)
+        While Aborted Is Nothing AndAlso DateTime.Now < Until
+            Application.DoEvents()
+            Thread.Sleep(10)
+        End While
+        Assert.True(Aborted.HasValue, "TransferComplete was not raised")
+        Return Aborted.Value
+    End Function
+
     <Fact>
     Public Sub GetFileHTTPWritesFileAndCountsAndRaisesComplete()
         Dim Body As Byte() = Encoding.ASCII.GetBytes(New String("x"c, 3000))
-        Using Server As New TestHttpServer(Body)
-            Dim Adapter As New HttpAdapter
-            Dim Done As New ManualResetEvent(False)
-            Dim Aborted As Boolean = True
-            AddHandler Adapter.TransferComplete, Sub(a As Boolean)
-                                                     Aborted = a
-                                                     Done.Set()
-                                                 End Sub
-            Dim Filename As String = Path.GetTempFileName()
+        Using Server As New TestHttpServer(Body), Window As New Form
             Dim Min As New TextBox, Max As New TextBox
-            Adapter.GetFileHTTP(Server.Url & "a.dat", Filename, Min, Max)
-
-            Assert.True(Done.WaitOne(10000))
-            Assert.False(Aborted)
+            Window.Controls.AddRange(New Control() {Min, Max})
+            Window.Show()
+            Control.CheckForIllegalCrossThreadCalls = True
+            Dim Filename As String = Path.GetTempFileName()
+            Try
+                Dim Adapter As New HttpAdapter
+                Assert.False(WaitForComplete(Adapter, Sub() Adapter.GetFileHTTP(Server.Url & "a.dat", Filename, Min, Max)))
+            Finally
+                Control.CheckForIllegalCrossThreadCalls = False
+            End Try
             Assert.Equal(Body, File.ReadAllBytes(Filename))
             Assert.Equal("3000", Min.Text)
             Assert.Equal("3000", Max.Text)
             File.Delete(Filename)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FailedDownloadIsCollectedAndReportedAborted()
+        Using Server As New TestHttpServer(New Byte(10) {})
+            Dim Adapter As New HttpAdapter
+            Dim Filename As String = Path.Combine(Path.GetTempPath(), "cynovan-no-folder", "a.dat")
+            Assert.True(WaitForComplete(Adapter, Sub() Adapter.GetFileHTTP(Server.Url, Filename)))
+            Assert.IsType(Of DirectoryNotFoundException)(Adapter.Exceptions(0))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CompleteHandlerCanStartTheNextDownload()
+        Using Server As New TestHttpServer(Encoding.ASCII.GetBytes("abc"))
+            Dim Adapter As New HttpAdapter
+            Dim Second As String = Path.GetTempFileName()
+            Dim Chained As Exception = Nothing
+            Dim Completed As Integer = 0
+            AddHandler Adapter.TransferComplete, Sub(a As Boolean)
+                                                     Completed += 1
+                                                     If Completed > 1 Then Return
+                                                     Try
+                                                         Adapter.GetFileHTTP(Server.Url, Second)
+                                                     Catch ex As Exception
+                                                         Chained = ex
+                                                     End Try
+                                                 End Sub
+            Adapter.GetFileHTTP(Server.Url, Path.GetTempFileName())
+            For Wait As Integer = 1 To 100
+                If Chained IsNot Nothing OrElse Completed = 2 Then Exit For
+                Thread.Sleep(100)
+            Next
+            Assert.Null(Chained)
+            Assert.Equal("abc", File.ReadAllText(Second))
         End Using
     End Sub
 

@@ -80,6 +80,14 @@ Public Class UpdaterTests
     End Sub
 
     <Fact>
+    Public Sub FailedDownloadIsSkippedAndUpdateGoesOn()
+        Directory.CreateDirectory(GameFile("game", "VELMENO.dat"))
+        Assert.Equal(0, Run("").ExitCode)
+        AssertServed("hull.art", "game", "artwork", "hull.art")
+        Assert.Equal("VELMENOClient started with arguments: " & Environment.NewLine, ClientLog())
+    End Sub
+
+    <Fact>
     Public Sub AllOnDirectPlayPortAlsoBringsItemsNotRequired()
         Assert.Equal(0, Run("-all", DirectPlay:=True).ExitCode)
         AssertServed("extras.art", "game", "artwork", "extras.art")
