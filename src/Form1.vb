@@ -249,7 +249,7 @@ Public Class Form1
     Private Sub StartVELMENO()
         ' All updates, start client
         Try
-            Dim ASGSEXE As String = RegistryAdapter.GetValue(RegistryAdapter.RegistrySection.LocalMachine, "Software\Microsoft\Microsoft Games\Allegiance\1.0", "EXE Path", "")
+            Dim ASGSEXE As String = RegistryAdapter.GetValue(RegistryAdapter.RegistrySection.LocalMachine, AllegRegistryKey, "EXE Path", "")
             If Not ASGSEXE.EndsWith("\") Then ASGSEXE += "\"
             ASGSEXE += "VELMENOClient.exe"
             If BetaMode Then

@@ -11,8 +11,8 @@ Public Module GameInstall
         Return Path.Combine(AppDomain.CurrentDomain.BaseDirectory, Name)
     End Function
 
-    ' Lays out Root/game (release, key 1.0) and Root/beta (key 1.1), each with its artwork folder,
-    ' puts the client stand-in in Root/game, and writes the registry values; Port = DirectPlay only
+    ' Lays out Root/game (release, key 1.0) and Root/beta (key 1.1), each with its artwork folder
+    ' and the client stand-in, and writes the registry values; Port = DirectPlay only
     ' when asked. The registry lives under MONO_REGISTRY_PATH, which the caller sets.
     Public Sub Install(ByVal Root As String, ByVal DirectPlay As Boolean)
         For Each Version As String In New String() {"1.0", "1.1"}
@@ -23,8 +23,8 @@ Public Module GameInstall
                 Key.SetValue("ArtPath", Path.Combine(ExePath, "artwork"))
                 Key.Flush()
             End Using
+            File.Copy(BesideMe("VELMENOClient.exe"), Path.Combine(ExePath, "VELMENOClient.exe"), True)
         Next
-        File.Copy(BesideMe("VELMENOClient.exe"), Path.Combine(Root, "game", "VELMENOClient.exe"), True)
         Using Key As RegistryKey = Registry.LocalMachine.CreateSubKey(GameKey & "1.0\VELMENO\2.0")
             If DirectPlay Then Key.SetValue("Port", "DirectPlay") Else Key.DeleteValue("Port", False)
             Key.Flush()

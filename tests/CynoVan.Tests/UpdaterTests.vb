@@ -40,8 +40,8 @@ Public Class UpdaterTests
         Assert.Equal(File.ReadAllBytes(Path.Combine(Served, Name)), File.ReadAllBytes(GameFile(Landed)))
     End Sub
 
-    Private Function ClientLog() As String
-        Dim Log As String = GameFile("game", "VELMENOClient.log")
+    Private Function ClientLog(Optional ByVal Folder As String = "game") As String
+        Dim Log As String = GameFile(Folder, "VELMENOClient.log")
         For Wait As Integer = 1 To 100
             If File.Exists(Log) Then Return File.ReadAllText(Log)
             Threading.Thread.Sleep(200)
@@ -61,7 +61,7 @@ Public Class UpdaterTests
         Assert.False(File.Exists(GameFile("game", "artwork", "extras.art")), "not required")
         Assert.False(File.Exists(GameFile("game", "artwork", "beta.art")), "beta only")
         Assert.False(File.Exists(GameFile("game", "readme.txt")), "no URL")
-        Assert.Empty(Directory.GetFileSystemEntries(GameFile("beta")))
+        Assert.False(File.Exists(GameFile("beta", "VELMENO.dat")))
         Assert.Equal("VELMENOClient started with arguments: " & Environment.NewLine, ClientLog())
     End Sub
 
@@ -102,7 +102,8 @@ Public Class UpdaterTests
         AssertServed("debug.art", "beta", "artwork", "dev", "debug.art")
         Assert.False(File.Exists(GameFile("beta", "artwork", "release.art")), "flagged N")
         Assert.False(File.Exists(GameFile("game", "VELMENO.dat")))
-        Assert.Equal("VELMENOClient started with arguments: -beta" & Environment.NewLine, ClientLog())
+        Assert.Null(ClientLog("game"))
+        Assert.Equal("VELMENOClient started with arguments: -beta" & Environment.NewLine, ClientLog("beta"))
     End Sub
 
     <Fact>
