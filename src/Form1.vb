@@ -98,8 +98,8 @@ Public Class Form1
         ' Turn the string back into the dataset
         SecureItemList = CType(SerialAdapter.DeSerialize(SerialAdapter.StringToBytes(ms)), DataSet)
 
-        ' Get the next update
-        GetUpdates()
+        ' Get the next update, if there is one
+        ContinueUpdate()
     End Sub
 
     Private Sub GetUpdates()
@@ -372,15 +372,16 @@ Public Class Form1
         Dim cspMD5 As New MD5CryptoServiceProvider
         Dim bytHash() As Byte
 
-        'create hash value from file          
-        bytHash = cspMD5.ComputeHash(fsFile)
+        'create hash value from file, then close file stream
+        Try
+            bytHash = cspMD5.ComputeHash(fsFile)
+        Finally
+            fsFile.Close()
+        End Try
 
         For Each bytTemp As Byte In bytHash
             strHash &= bytTemp.ToString("X")
         Next
-
-        'close file stream
-        fsFile.Close()
 
         'return value
         Return strHash

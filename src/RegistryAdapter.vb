@@ -46,6 +46,7 @@ Public MustInherit Class RegistryAdapter
                 RegKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(Key, True)
         End Select
         RegKey.DeleteValue(Item)
+        RegKey.Close()
     End Sub
 
     Public Shared Sub DeleteTree(ByVal Section As RegistrySection, ByVal Key As String)
