@@ -102,8 +102,8 @@ Public Class UpdaterTests
         AssertServed("debug.art", "beta", "artwork", "dev", "debug.art")
         Assert.False(File.Exists(GameFile("beta", "artwork", "release.art")), "flagged N")
         Assert.False(File.Exists(GameFile("game", "VELMENO.dat")))
-        Assert.Null(ClientLog("game"))
         Assert.Equal("VELMENOClient started with arguments: -beta" & Environment.NewLine, ClientLog("beta"))
+        Assert.False(File.Exists(GameFile("game", "VELMENOClient.log")))
     End Sub
 
     <Fact>
