@@ -67,17 +67,17 @@ Public Class Form1
     Private Sub InitUpdate()
         ' Retrieve a list of files to be updated.
 
-        Dim x As Integer
-        Dim ms As String
+        Dim ResultCode As Integer
+        Dim SecureItems As String
         Dim objVELMENO As VELMENO.VELMENO = CreateWebService()
 
         SecureItemList = New DataSet
-        ms = ""
+        SecureItems = ""
 
-        x = objVELMENO.SecureList(ms)
+        ResultCode = objVELMENO.SecureList(SecureItems)
 
         ' 0 = OK; 1 = Other Error; 2 = Error Due to Protection Module
-        Select Case x
+        Select Case ResultCode
             Case 2
                 ' Probably ddos or brute force attach, show message and close client
                 Halt("VELMENO Protection Tripped.  Will automatically unlock in 15 minutes.")
@@ -96,7 +96,7 @@ Public Class Form1
         End Select
 
         ' Turn the string back into the dataset
-        SecureItemList = CType(SerialAdapter.DeSerialize(SerialAdapter.StringToBytes(ms)), DataSet)
+        SecureItemList = CType(SerialAdapter.DeSerialize(SerialAdapter.StringToBytes(SecureItems)), DataSet)
 
         ' Get the next update, if there is one
         ContinueUpdate()
