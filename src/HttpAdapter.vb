@@ -10,13 +10,13 @@ Public Class HttpAdapter
     Protected mTransferInProgress As Boolean
     Protected mExceptions As New ArrayList
     Protected mHandleExceptions As Boolean = False
-    Protected T As New System.Threading.Thread(AddressOf ThreadDelegate)
+    Protected mTransferThread As New System.Threading.Thread(AddressOf ThreadDelegate)
 
     Event TransferComplete(ByVal Aborted As Boolean)
 
     Public ReadOnly Property TransferState() As String
         Get
-            Return T.ThreadState.ToString
+            Return mTransferThread.ThreadState.ToString
         End Get
     End Property
 
@@ -39,9 +39,9 @@ Public Class HttpAdapter
         If Not mTransferInProgress Then
             HandleException(New Exception("There is no transfer in progress to Cancel."))
         End If
-        T.Abort()
+        mTransferThread.Abort()
         mTransferInProgress = False
-        T = New System.Threading.Thread(AddressOf ThreadDelegate)
+        mTransferThread = New System.Threading.Thread(AddressOf ThreadDelegate)
         RaiseEvent TransferComplete(True)
     End Sub
 
@@ -58,8 +58,8 @@ Public Class HttpAdapter
         mFilename = Filename
         mProgressMinGUI = ProgressMinGUI
         mProgressMaxGUI = ProgressMaxGUI
-        T.IsBackground = True
-        T.Start()
+        mTransferThread.IsBackground = True
+        mTransferThread.Start()
     End Sub
 
     Protected Sub ThreadDelegate()
@@ -67,7 +67,7 @@ Public Class HttpAdapter
         Dim Failures As Integer = mExceptions.Count
         TransferFile(mURL, mFilename, mProgressMinGUI, mProgressMaxGUI)
         mTransferInProgress = False
-        T = New System.Threading.Thread(AddressOf ThreadDelegate)
+        mTransferThread = New System.Threading.Thread(AddressOf ThreadDelegate)
         RaiseEvent TransferComplete(mExceptions.Count > Failures)
     End Sub
 
@@ -133,16 +133,13 @@ Public Class HttpAdapter
     End Function
 
     Protected Function StreamToString(ByVal IncomingStream As Stream) As String
-        Dim encod As System.Text.Encoding = System.Text.Encoding.UTF8
-        Dim sr As New StreamReader(IncomingStream, encod)
+        Dim sr As New StreamReader(IncomingStream, System.Text.Encoding.UTF8)
         Dim ReadBuffer(1024) As Char
         Dim BytesRead As Integer = sr.Read(ReadBuffer, 0, 1024)
-        Dim CurPos As Long
         Dim ReturnString As String
         While BytesRead > 0
             ReturnString &= New String(ReadBuffer, 0, BytesRead)
             BytesRead = sr.Read(ReadBuffer, 0, 1024)
-            CurPos += BytesRead
         End While
         sr.Close()
         Return ReturnString
