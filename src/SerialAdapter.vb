@@ -6,8 +6,7 @@ Public MustInherit Class SerialAdapter
         Dim BinaryFormat As New BinaryFormatter
         Dim OutputStream As New MemoryStream
         BinaryFormat.Serialize(OutputStream, ObjectToSerialize)
-        Dim ReturnValue As Byte() = OutputStream.ToArray
-        Return ReturnValue
+        Return OutputStream.ToArray
     End Function
 
     Public Shared Function Serialize(ByVal ObjectToSerialize As Object, ByVal Filename As String) As FileInfo
@@ -22,8 +21,7 @@ Public MustInherit Class SerialAdapter
     Public Shared Function DeSerialize(ByVal SerializedObject As Byte()) As Object
         Dim SerializedStream As New MemoryStream(SerializedObject)
         Dim BinaryFormat As New BinaryFormatter
-        Dim ReturnValue As Object = BinaryFormat.Deserialize(SerializedStream)
-        Return ReturnValue
+        Return BinaryFormat.Deserialize(SerializedStream)
     End Function
 
     Public Shared Function DeSerialize(ByVal SerializedObjectFile As String) As Object
